@@ -1190,6 +1190,14 @@ Public Class OpenDialogLITE
     ''' needs to open a document. The second argument False opens the drawing for writing. A missing
     ''' file gives a command-line message on the active document instead.
     ''' </summary>
+    <CommandMethod("MELMEVEX_XREFDialog", CommandFlags.Session)> _
+    Public Shared Sub XREFDialog()
+        Using dlg As New OpenDialogLITE
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(dlg)
+        End Using
+
+    End Sub
+
     <CommandMethod("MELMEVEX_XREFOpenDrawing", CommandFlags.Session)> _
     Public Shared Sub Open()
         Dim docMngr As Autodesk.AutoCAD.ApplicationServices.DocumentCollection = acadApp.DocumentManager
