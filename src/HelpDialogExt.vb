@@ -22,8 +22,4 @@ Public Class HelpDialogExt
             "This Lite version lists at most five references for each drawing."}
     End Sub
 
-    Private Sub btn_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Close.Click
-        Me.Close()
-    End Sub
-
 End Class

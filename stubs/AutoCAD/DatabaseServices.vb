@@ -119,7 +119,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    Public Class RasterImageDef
+    ''' <summary>An image or underlay definition: both give the path as written.</summary>
+    Public MustInherit Class FileDefinition
         Inherits DBObject
 
         Public ReadOnly Property SourceFileName As String
@@ -133,6 +134,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return ItemPath
             End Get
         End Property
+    End Class
+
+    Public Class RasterImageDef
+        Inherits FileDefinition
 
         Public ReadOnly Property IsLoaded As Boolean
             Get
@@ -151,19 +156,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     ''' <summary>The definitions of DWF, PDF and DGN underlays.</summary>
     Public MustInherit Class UnderlayDefinition
-        Inherits DBObject
-
-        Public ReadOnly Property SourceFileName As String
-            Get
-                Return ItemPath
-            End Get
-        End Property
-
-        Public ReadOnly Property ActiveFileName As String
-            Get
-                Return ItemPath
-            End Get
-        End Property
+        Inherits FileDefinition
 
         Public ReadOnly Property Loaded As Boolean
             Get
@@ -295,7 +288,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                         Case "DGN" : obj = New DgnDefinition
                     End Select
                 End If
-                If obj Is Nothing Then Throw New Runtime.Exception("eInvalidDwgVersion: " & fileName & " is not a drawing")
+                If obj Is Nothing Then Throw New Runtime.Exception(fileName & " is not a drawing")
                 obj.Kind = fields(0)
                 obj.ItemName = fields(1)
                 obj.ItemPath = fields(2)
