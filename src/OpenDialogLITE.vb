@@ -1186,9 +1186,7 @@ Public Class OpenDialogLITE
 
 
     ''' <summary>
-    ''' The Session flag runs this command in application context, which DocumentCollection.Open
-    ''' needs to open a document. The second argument False opens the drawing for writing. A missing
-    ''' file gives a command-line message on the active document instead.
+    ''' Opens this dialog. The CAD program shows it modally.
     ''' </summary>
     <CommandMethod("MELMEVEX_XREFDialog", CommandFlags.Session)> _
     Public Shared Sub XREFDialog()
@@ -1198,6 +1196,11 @@ Public Class OpenDialogLITE
 
     End Sub
 
+    ''' <summary>
+    ''' The Session flag runs this command in application context, which DocumentCollection.Open
+    ''' needs to open a document. The second argument False opens the drawing for writing. A missing
+    ''' file gives a command-line message on the active document instead.
+    ''' </summary>
     <CommandMethod("MELMEVEX_XREFOpenDrawing", CommandFlags.Session)> _
     Public Shared Sub Open()
         Dim docMngr As Autodesk.AutoCAD.ApplicationServices.DocumentCollection = acadApp.DocumentManager
