@@ -21,6 +21,12 @@ Public Class StartTests
         Return output.ToString()
     End Function
 
+    ''' <summary>house.dwg, with one unloaded xref, roof.</summary>
+    Private Function HouseDrawing() As String
+        User.Drawing(folder, "roof.dwg")
+        Return User.Drawing(folder, "house.dwg", "XREF|roof|roof.dwg|Unloaded")
+    End Function
+
     ''' <summary>Selects the drawing in the dialog, then clicks the named button.</summary>
     Private Shared Sub SelectsThenClicks(user As User, drawing As String, button As String)
         user.Does(Of OpenDialogLITE)(Sub(d) User.Part(d, "btn_Load").PerformClick())
@@ -49,8 +55,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub SaveAndOpenSavesThenOpensTheDrawing()
-        User.Drawing(folder, "roof.dwg")
-        Dim drawing As String = User.Drawing(folder, "house.dwg", "XREF|roof|roof.dwg|Unloaded")
+        Dim drawing As String = HouseDrawing()
         Using user As New User
             SelectsThenClicks(user, drawing, "btn_SaveOpen")
             user.Answers()
@@ -63,8 +68,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub OpenWithoutSavingOpensTheDrawingUnchanged()
-        User.Drawing(folder, "roof.dwg")
-        Dim drawing As String = User.Drawing(folder, "house.dwg", "XREF|roof|roof.dwg|Unloaded")
+        Dim drawing As String = HouseDrawing()
         Using user As New User
             SelectsThenClicks(user, drawing, "btnOpenNoSave")
             Assert.Contains("Drawing now open: " & drawing, Host("MELMEVEX_XREFDialog"))
