@@ -26,6 +26,8 @@ Public Module Program
             Do While Document.Queued.Count > 0
                 Run(Document.Queued.Dequeue())
             Loop
+            ' As the host's message loop would, let the windows of a closed dialog go away.
+            System.Windows.Forms.Application.DoEvents()
         Loop
     End Sub
 
@@ -52,15 +54,19 @@ Public Module Program
         Dim documents As DocumentCollection = Core.Application.DocumentManager
         Dim active As Document = documents.MdiActiveDocument
         Dim method As MethodInfo = Nothing
-        If words(0) = "" Then
-            Return
-        ElseIf words(0).Equals("NETLOAD", StringComparison.OrdinalIgnoreCase) AndAlso words.Length > 1 Then
-            NetLoad(words(1).Trim())
-        ElseIf commands.TryGetValue(words(0), method) Then
-            method.Invoke(Nothing, Nothing)
-        Else
-            Console.WriteLine("Unknown command """ & words(0).ToUpperInvariant() & """.")
-        End If
+        If words(0) = "" Then Return
+        ' As the host does, a failing command is reported and the prompt comes back.
+        Try
+            If words(0).Equals("NETLOAD", StringComparison.OrdinalIgnoreCase) AndAlso words.Length > 1 Then
+                NetLoad(words(1).Trim())
+            ElseIf commands.TryGetValue(words(0), method) Then
+                method.Invoke(Nothing, Nothing)
+            Else
+                Console.WriteLine("Unknown command """ & words(0).ToUpperInvariant() & """.")
+            End If
+        Catch ex As System.Exception
+            Console.WriteLine("Error in " & words(0).ToUpperInvariant() & ": " & If(ex.InnerException, ex).Message)
+        End Try
         If documents.MdiActiveDocument IsNot active Then
             Console.WriteLine("Drawing now open: " & documents.MdiActiveDocument.Name)
         End If
