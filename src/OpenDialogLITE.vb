@@ -51,6 +51,7 @@ Public Class OpenDialogLITE
         Dim indx As Integer = fpath.LastIndexOf("\") + 1
         Dim directoryPath As String = fpath.Remove(indx, fpath.Length - indx)
         Dim myStream As System.IO.Stream = Nothing
+        Dim xrefDb As Database = Nothing
         Dim fileDialog As New OpenFileDialog()
 
         fileDialog.InitialDirectory = directoryPath
@@ -80,7 +81,7 @@ Public Class OpenDialogLITE
                     If (myStream IsNot Nothing) Then
                         ' Database(False, False) creates an empty database not tied to any
                         ' document, so the drawing is scanned without opening it in the editor.
-                        Dim xrefDb As New Database(False, False)
+                        xrefDb = New Database(False, False)
                         xrefDb.ReadDwgFile(hostPath, System.IO.FileShare.Read, False, "")
                         Dim tr2 As Transaction = xrefDb.TransactionManager.StartTransaction
 
@@ -341,7 +342,6 @@ Public Class OpenDialogLITE
                                 Next
                             End If
 
-                            xrefDb.Dispose()
                             tr2.Commit()
                             tr2.Dispose()
                         End Using
@@ -353,6 +353,9 @@ Public Class OpenDialogLITE
                     ' Check this again, since we're paranoid
                     If (myStream IsNot Nothing) Then
                         myStream.Close()
+                    End If
+                    If (xrefDb IsNot Nothing) Then
+                        xrefDb.Dispose()
                     End If
                 End Try
 
@@ -385,6 +388,7 @@ Public Class OpenDialogLITE
             ' database is not reused.
             xrefDb.ReadDwgFile(hostPath, System.IO.FileShare.ReadWrite, False, "")
             LoadUnloadXREFs(xrefDb, True)
+            xrefDb.Dispose()
             Dim mdiActiveDocument As Document = acadApp.DocumentManager.MdiActiveDocument
             ' SendStringToExecute only queues the command, so it runs after this handler returns
             ' and the dialog has closed. The trailing space ends the command like Enter. The
@@ -407,6 +411,7 @@ Public Class OpenDialogLITE
             ' to match objects and to build its summary. The error list and hostPath are left as
             ' they were.
             LoadUnloadXREFs(xrefDb, True)
+            xrefDb.Dispose()
             lblDrawing.Text = "Current Selected Drawing: NONE"
             XrefListLoaded.Items.Clear()
             XrefListUnloaded.Items.Clear()
@@ -518,12 +523,12 @@ Public Class OpenDialogLITE
 
 
     ''' <summary>
-    ''' Returns True when the file cannot be opened with FileShare.None, whatever the exception.
+    ''' Returns True when the file cannot be opened for writing with FileShare.None, whatever the exception.
     ''' Returns False only after a successful exclusive open and close.
     ''' </summary>
     Private Shared Function FileInUse(ByVal sFile As String) As Boolean
         Try
-            Dim f As System.IO.FileStream = System.IO.File.Open(sFile, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.None)
+            Dim f As System.IO.FileStream = System.IO.File.Open(sFile, System.IO.FileMode.Open, System.IO.FileAccess.ReadWrite, System.IO.FileShare.None)
             f.Close()
             f.Dispose()
             f = Nothing
@@ -714,6 +719,7 @@ Public Class OpenDialogLITE
 
                 Next
             End If
+            xrefTrans.Commit()
             If save = True Then
                 ' CloseInput(True) reads the whole drawing into memory and releases the file
                 ' opened by ReadDwgFile. It must come before SaveAs, because SaveAs writes back to
@@ -722,7 +728,6 @@ Public Class OpenDialogLITE
                 xrefDb.CloseInput(True)
                 xrefDb.SaveAs(hostPath, Autodesk.AutoCAD.DatabaseServices.DwgVersion.Current)
             End If
-            xrefTrans.Commit()
             xrefTrans.Dispose()
         End Using
 
@@ -782,7 +787,7 @@ Public Class OpenDialogLITE
                         Dim pathname As String = oBTR.PathName
                         If pathname.Contains("\") Then
                             If pathname.Contains(".\") Then
-                                xfrpath = System.IO.Path.GetDirectoryName(hostPath) & "\" & System.IO.Path.GetFileName(pathname)
+                                xfrpath = System.IO.Path.GetDirectoryName(hostPath) & "\" & pathname
                             Else
                                 xfrpath = pathname
                             End If
@@ -879,7 +884,7 @@ Public Class OpenDialogLITE
                                                                 End If
                                                             End If
                                                         Next
-                                                        If found = 0 Then
+                                                        If found = 0 And nestedparent Is Nothing Then
                                                             nestedparent = GetNestedXREFParentFile(xfrDb, nestedBlockName)
                                                         End If
                                                     End If
@@ -1152,14 +1157,14 @@ Public Class OpenDialogLITE
     End Sub
     ''' <summary>
     ''' Resolves a reference path against the folder of mainpath. For a host of C:\p\h.dwg: "a.png"
-    ''' gives C:\p\a.png; ".\sub\a.png" or any path containing ".\" gives C:\p\a.png, dropping the
-    ''' subfolder; any other path with a backslash is returned unchanged.
+    ''' gives C:\p\a.png; ".\sub\a.png" or any path containing ".\" gives C:\p\.\sub\a.png, keeping
+    ''' its folders; any other path with a backslash is returned unchanged.
     ''' </summary>
     Private Function ConvertPaths(ByVal mainpath As String, ByVal objectpath As String) As String
         Dim mainfilepath As String = Nothing
         If objectpath.Contains("\") Then
             If objectpath.Contains(".\") Then
-                mainfilepath = System.IO.Path.GetDirectoryName(mainpath) & "\" & System.IO.Path.GetFileName(objectpath)
+                mainfilepath = System.IO.Path.GetDirectoryName(mainpath) & "\" & objectpath
             Else
                 mainfilepath = objectpath
             End If

@@ -224,20 +224,41 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class Transaction
         Implements IDisposable
 
+        Private ReadOnly manager As TransactionManager
+        Private ended As Boolean
+
+        Friend Sub New(manager As TransactionManager)
+            Me.manager = manager
+            manager.Open += 1
+        End Sub
+
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             Return id.Target
         End Function
 
+        ''' <summary>As in the CAD program, a transaction can't be committed once its database is disposed.</summary>
         Public Sub Commit()
+            If manager.Database.IsDisposed Then Throw New ObjectDisposedException("Database")
+            Dispose()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
+            If Not ended Then manager.Open -= 1
+            ended = True
         End Sub
     End Class
 
     Public Class TransactionManager
+        Friend ReadOnly Database As Database
+        ''' <summary>Transactions started and not yet committed or disposed.</summary>
+        Friend Open As Integer
+
+        Friend Sub New(database As Database)
+            Me.Database = database
+        End Sub
+
         Public Function StartTransaction() As Transaction
-            Return New Transaction
+            Return New Transaction(Me)
         End Function
     End Class
 
@@ -253,7 +274,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
         End Sub
 
-        Public ReadOnly Property TransactionManager As New TransactionManager
+        Public ReadOnly Property TransactionManager As New TransactionManager(Me)
+        Friend IsDisposed As Boolean
 
         Public ReadOnly Property BlockTableId As ObjectId
             Get
@@ -365,6 +387,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Public Sub SaveAs(fileName As String, version As DwgVersion)
+            ' As in the CAD program, objects still open in a transaction can't be saved.
+            If TransactionManager.Open > 0 Then Throw New Runtime.Exception("objects are open in a transaction")
             Using writer As New StreamWriter(fileName, False)
                 For Each obj As DBObject In objects
                     writer.WriteLine(String.Join("|", obj.Kind, obj.ItemName, obj.ItemPath, If(obj.IsOn, "Loaded", "Unloaded")))
@@ -373,6 +397,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
+            IsDisposed = True
         End Sub
     End Class
 

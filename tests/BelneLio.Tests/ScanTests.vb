@@ -48,6 +48,14 @@ Public Class ScanTests
             Assert.Empty(User.Entries(dlg, "XrefListLoaded"))
             Assert.Empty(User.Entries(dlg, "XrefListUnloaded"))
             Assert.Equal({"model.dwf (File Not Found)", "plan.pdf (Unloaded - Open DWG to Reload)"}, User.Entries(dlg, "ErrorList"))
+
+            ' Relative paths keep their folders: ..\roof.dwg and ..\img\logo.png from a drawing in sheets.
+            User.Drawing(IO.Directory.CreateDirectory(IO.Path.Combine(folder, "img")).FullName, "logo.png")
+            Dim sheets As String = IO.Directory.CreateDirectory(IO.Path.Combine(folder, "sheets")).FullName
+            Assert.Empty(Selects(dlg, User.Drawing(sheets, "plan.dwg", "XREF|roof|..\roof.dwg|Unloaded", "IMAGE|logo|..\img\logo.png|Loaded")))
+            Assert.Equal({"logo.png"}, User.Entries(dlg, "XrefListLoaded"))
+            Assert.Equal({"roof"}, User.Entries(dlg, "XrefListUnloaded"))
+            Assert.Empty(User.Entries(dlg, "ErrorList"))
         End Using
     End Sub
 
@@ -79,6 +87,9 @@ Public Class ScanTests
             End Using
             Selects(dlg, host)
             Assert.Equal({"gone (File Not Found)", "deep_nest (Nested Reference) - [Parent File: site ]"}, User.Entries(dlg, "ErrorList"))
+            ' A loaded reference after the parent, that doesn't hold the nested one, keeps the parent found.
+            Selects(dlg, User.Drawing(folder, "two.dwg", "XREF|site|site.dwg|Loaded", "XREF|roof|roof.dwg|Loaded"))
+            Assert.Equal({"deep_nest (Nested Reference) - [Parent File: site ]"}, User.Entries(dlg, "ErrorList"))
         End Using
     End Sub
 
