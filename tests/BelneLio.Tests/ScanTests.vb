@@ -155,6 +155,15 @@ Public Class ScanTests
                 User.Part(dlg, "btnSave").PerformClick()
                 Assert.Equal({"Please check an XREF to load or unload... "}, user.Messages)
             End Using
+
+            ' Immutable, as the tests run as root, who may write to a file that is only read-only.
+            Dim readOnlyDrawing As String = User.Drawing(folder, "readonly.dwg", "XREF|roof|roof.dwg|Unloaded")
+            Process.Start("chattr", "+i " & readOnlyDrawing).WaitForExit()
+            Try
+                Assert.Equal({"Selected file is already open or is read only, cannot proceed further." & vbLf & "Please close the file or change the read/write status and try again."}, Selects(dlg, readOnlyDrawing, 1))
+            Finally
+                Process.Start("chattr", "-i " & readOnlyDrawing).WaitForExit()
+            End Try
         End Using
     End Sub
 End Class
