@@ -548,9 +548,9 @@ Public Class OpenDialogLITE
         Dim ulist As String = Nothing
         Using xrefTrans As Transaction = xrefDb.TransactionManager.StartTransaction()
 
-            Dim updatedXrefIds, unloadXrefIds As ObjectIdCollection
-            updatedXrefIds = New ObjectIdCollection
+            Dim unloadXrefIds, reloadXrefIds As ObjectIdCollection
             unloadXrefIds = New ObjectIdCollection
+            reloadXrefIds = New ObjectIdCollection
 
             Dim oBT As BlockTable = xrefDb.BlockTableId.GetObject(OpenMode.ForWrite)
 
@@ -562,7 +562,7 @@ Public Class OpenDialogLITE
                         For Each cItm As String In XrefListUnloaded.CheckedItems
 
                             If cItm = oBTR.Name Then
-                                unloadXrefIds.Add(oId)
+                                reloadXrefIds.Add(oId)
 
                             End If
                         Next
@@ -571,7 +571,7 @@ Public Class OpenDialogLITE
                         For Each cItm As String In XrefListLoaded.CheckedItems
 
                             If cItm = oBTR.Name Then
-                                updatedXrefIds.Add(oId)
+                                unloadXrefIds.Add(oId)
 
                             End If
                         Next
@@ -579,17 +579,15 @@ Public Class OpenDialogLITE
                 End If
             Next
 
-            ' unloadXrefIds holds the blocks checked in the Unloaded list, so these are reloaded.
-            ' updatedXrefIds holds those checked in the Loaded list, and those are unloaded.
             If XrefListUnloaded.CheckedItems.Count > 0 Then
-                If unloadXrefIds.Count > 0 Then
-                    xrefDb.ReloadXrefs(unloadXrefIds)
+                If reloadXrefIds.Count > 0 Then
+                    xrefDb.ReloadXrefs(reloadXrefIds)
                 End If
             End If
 
             If XrefListLoaded.CheckedItems.Count > 0 Then
-                If updatedXrefIds.Count > 0 Then
-                    xrefDb.UnloadXrefs(updatedXrefIds)
+                If unloadXrefIds.Count > 0 Then
+                    xrefDb.UnloadXrefs(unloadXrefIds)
                 End If
             End If
             ' Iterate the DBDictionary
