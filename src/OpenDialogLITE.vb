@@ -203,14 +203,14 @@ Public Class OpenDialogLITE
                                         ' LoadUnloadXREFs matches images by ActiveFileName. The
                                         ' existence check uses SourceFileName resolved against the
                                         ' host folder.
-                                        Dim rhstDef As RasterImageDef = CType(tr2.GetObject(dictEntry.Value, OpenMode.ForRead), RasterImageDef)
-                                        Dim indx2 As Integer = rhstDef.ActiveFileName.LastIndexOf("\")
-                                        Dim filename As String = rhstDef.ActiveFileName.Remove(0, indx2 + 1)
-                                        Dim fullname As String = ConvertPaths(hostPath, rhstDef.SourceFileName)
+                                        Dim imageDef As RasterImageDef = CType(tr2.GetObject(dictEntry.Value, OpenMode.ForRead), RasterImageDef)
+                                        Dim indx2 As Integer = imageDef.ActiveFileName.LastIndexOf("\")
+                                        Dim filename As String = imageDef.ActiveFileName.Remove(0, indx2 + 1)
+                                        Dim fullname As String = ConvertPaths(hostPath, imageDef.SourceFileName)
 
 
                                         If System.IO.File.Exists(fullname) = True Then
-                                            If rhstDef.IsLoaded Then
+                                            If imageDef.IsLoaded Then
                                                 XrefListLoaded.Items.Add(filename)
                                                 refcnt += 1
                                             Else
@@ -500,9 +500,9 @@ Public Class OpenDialogLITE
     End Sub
     Private Sub btn_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Help.Click
 
-        Using ayHlp As New HelpDialogExt
+        Using helpDialog As New HelpDialogExt
 
-            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(ayHlp)
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(helpDialog)
 
         End Using
 
@@ -597,15 +597,15 @@ Public Class OpenDialogLITE
             If nod.Contains(sDictionaryName) Then
                 Dim dictDics As DBDictionary = CType(xrefTrans.GetObject(nod.GetAt(sDictionaryName), OpenMode.ForWrite), DBDictionary)
                 For Each dictEntry As DBDictionaryEntry In dictDics
-                    Dim rhstDef As RasterImageDef = CType(xrefTrans.GetObject(dictEntry.Value, OpenMode.ForWrite), RasterImageDef)
-                    Dim indx2 As Integer = rhstDef.ActiveFileName.LastIndexOf("\")
-                    Dim filename As String = rhstDef.ActiveFileName.Remove(0, indx2 + 1)
+                    Dim imageDef As RasterImageDef = CType(xrefTrans.GetObject(dictEntry.Value, OpenMode.ForWrite), RasterImageDef)
+                    Dim indx2 As Integer = imageDef.ActiveFileName.LastIndexOf("\")
+                    Dim filename As String = imageDef.ActiveFileName.Remove(0, indx2 + 1)
 
                     If XrefListUnloaded.CheckedItems.Count > 0 Then
                         For Each cItm As String In XrefListUnloaded.CheckedItems
 
                             If cItm = filename Then
-                                rhstDef.Load()
+                                imageDef.Load()
 
                             End If
                         Next
@@ -615,7 +615,7 @@ Public Class OpenDialogLITE
                         For Each cItm As String In XrefListLoaded.CheckedItems
 
                             If cItm = filename Then
-                                rhstDef.Unload(False)
+                                imageDef.Unload(False)
 
                             End If
                         Next
@@ -642,8 +642,8 @@ Public Class OpenDialogLITE
                                 ' display is regenerated. RecordGraphicsModified needs the object
                                 ' open for write, hence the UpgradeOpen on an object fetched
                                 ' ForRead.
-                                Dim myDependatCol As ObjectIdCollection = dwfDef.GetPersistentReactorIds()
-                                For Each dependId As ObjectId In myDependatCol
+                                Dim dependentIds As ObjectIdCollection = dwfDef.GetPersistentReactorIds()
+                                For Each dependId As ObjectId In dependentIds
                                     Dim dependObj As DBObject = xrefTrans.GetObject(dependId, OpenMode.ForRead)
                                     If TypeOf dependObj Is DwfReference Then
                                         Dim dwfRef As DwfReference = TryCast(dependObj, DwfReference)
@@ -671,8 +671,8 @@ Public Class OpenDialogLITE
 
                             If cItm = filename Then
                                 pdfDef.Unload()
-                                Dim myDependatCol As ObjectIdCollection = pdfDef.GetPersistentReactorIds()
-                                For Each dependId As ObjectId In myDependatCol
+                                Dim dependentIds As ObjectIdCollection = pdfDef.GetPersistentReactorIds()
+                                For Each dependId As ObjectId In dependentIds
                                     Dim dependObj As DBObject = xrefTrans.GetObject(dependId, OpenMode.ForRead)
                                     If TypeOf dependObj Is PdfReference Then
                                         Dim pdfRef As PdfReference = TryCast(dependObj, PdfReference)
@@ -700,8 +700,8 @@ Public Class OpenDialogLITE
                         For Each cItm As String In XrefListLoaded.CheckedItems
                             If cItm = filename Then
                                 dgnDef.Unload()
-                                Dim myDependatCol As ObjectIdCollection = dgnDef.GetPersistentReactorIds()
-                                For Each dependId As ObjectId In myDependatCol
+                                Dim dependentIds As ObjectIdCollection = dgnDef.GetPersistentReactorIds()
+                                For Each dependId As ObjectId In dependentIds
                                     Dim dependObj As DBObject = xrefTrans.GetObject(dependId, OpenMode.ForRead)
                                     If TypeOf dependObj Is DgnReference Then
                                         Dim dgnRef As DgnReference = TryCast(dependObj, DgnReference)
@@ -857,14 +857,14 @@ Public Class OpenDialogLITE
 
                                                     Dim xfrDb As New Database(False, False)
                                                     xfrDb.ReadDwgFile(xfrpath, System.IO.FileShare.Read, False, "")
-                                                    Dim newXrfGrpg As XrefGraph = xfrDb.GetHostDwgXrefGraph(False)
-                                                    newXrfGrpg.InitializeLifetimeService()
-                                                    If (newXrfGrpg.NumNodes > 0) Then
+                                                    Dim newXrfGrf As XrefGraph = xfrDb.GetHostDwgXrefGraph(False)
+                                                    newXrfGrf.InitializeLifetimeService()
+                                                    If (newXrfGrf.NumNodes > 0) Then
                                                         Dim found As Integer = 0
                                                         Dim k As Integer = 0
-                                                        For k = 0 To newXrfGrpg.NumNodes - 1
+                                                        For k = 0 To newXrfGrf.NumNodes - 1
 
-                                                            Dim newXrfNode As XrefGraphNode = newXrfGrpg.GetXrefNode(k)
+                                                            Dim newXrfNode As XrefGraphNode = newXrfGrf.GetXrefNode(k)
                                                             Dim indx3 As Integer = newXrfNode.Name.LastIndexOf("\")
                                                             Dim nestedfile As String = newXrfNode.Name.Remove(0, indx3 + 1)
 
@@ -936,10 +936,10 @@ Public Class OpenDialogLITE
                                     For Each dictEntry As DBDictionaryEntry In dictDics
 
                                         If refcnt < 5 Then
-                                            Dim rhstDef As RasterImageDef = CType(xrefTrans.GetObject(dictEntry.Value, OpenMode.ForRead), RasterImageDef)
-                                            Dim indx2 As Integer = rhstDef.SourceFileName.LastIndexOf("\")
-                                            Dim filename As String = rhstDef.SourceFileName.Remove(0, indx2 + 1)
-                                            Dim fullname As String = ConvertPaths(hostPath, rhstDef.SourceFileName)
+                                            Dim imageDef As RasterImageDef = CType(xrefTrans.GetObject(dictEntry.Value, OpenMode.ForRead), RasterImageDef)
+                                            Dim indx2 As Integer = imageDef.SourceFileName.LastIndexOf("\")
+                                            Dim filename As String = imageDef.SourceFileName.Remove(0, indx2 + 1)
+                                            Dim fullname As String = ConvertPaths(hostPath, imageDef.SourceFileName)
 
                                             If System.IO.File.Exists(fullname) = True Then
 
