@@ -631,7 +631,6 @@ Public Class OpenDialogLITE
                     Dim dwfDef As DwfDefinition = CType(xrefTrans.GetObject(dictEntry.Value, OpenMode.ForWrite), DwfDefinition)
                     Dim indx2 As Integer = dwfDef.ActiveFileName.LastIndexOf("\")
                     Dim filename As String = dwfDef.ActiveFileName.Remove(0, indx2 + 1)
-                    Dim ugfilename As String = filename.Replace(".dwf", "")
                     If XrefListLoaded.CheckedItems.Count > 0 Then
                         For Each cItm As String In XrefListLoaded.CheckedItems
 
@@ -728,9 +727,6 @@ Public Class OpenDialogLITE
             End If
             xrefTrans.Dispose()
         End Using
-
-        xlist = Nothing
-        ulist = Nothing
 
 
         ' The summary uses the number of checked items, not the number of objects actually
